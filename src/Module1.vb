@@ -182,6 +182,20 @@ Module Module1
             FileClose(1)
             MsgBox("アクティベーションが完了しました。" & vbNewLine & "ライセンスキーは大切に保管してください。", MsgBoxStyle.Information, "MalBlocker アクティベーション完了")
         End Try
+        If LoadSettings() = False Then
+            Mutx.ReleaseMutex()
+            Exit Sub
+        End If
+        ' Application.Run blocks until the main form closes. Only after that is the mutex
+        ' released.
+        Application.Run(New Form1)
+        Mutx.ReleaseMutex()
+    End Sub
+    ''' <summary>
+    ''' Loads the settings from the per-user config.ini, else the shared one, else the built-in
+    ''' defaults. Returns False when the user declines to reset a damaged per-user file.
+    ''' </summary>
+    Friend Function LoadSettings() As Boolean
         ' The per-user config.ini is read line by line in a fixed order: nine strings, three
         ' Booleans, thirty Booleans, nine strings, then Option51 and Option211. A short file or a
         ' value CBool cannot parse sends everything to the Catch.
@@ -381,75 +395,77 @@ Module Module1
                     Option51 = True
                     Option211 = False
                 End Try
-                If IO.Directory.Exists(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\Selrezo\MalBlocker") = False Then
-                    IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\Selrezo\MalBlocker")
-                End If
-                ' The write order must match the read order above line for line, or the next start
-                ' will report a damaged file. CStr on a Boolean writes "True" or "False", which
-                ' CBool reads back.
-                FileOpen(1, Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\Selrezo\MalBlocker\config.ini", OpenMode.Output)
-                PrintLine(1, Option1(0))
-                PrintLine(1, Option1(1))
-                PrintLine(1, Option1(2))
-                PrintLine(1, Option1(3))
-                PrintLine(1, Option1(4))
-                PrintLine(1, Option1(5))
-                PrintLine(1, Option1(6))
-                PrintLine(1, Option1(7))
-                PrintLine(1, Option1(8))
-                PrintLine(1, CStr(Option21))
-                PrintLine(1, CStr(Option22))
-                PrintLine(1, CStr(Option23))
-                PrintLine(1, CStr(Option301))
-                PrintLine(1, CStr(Option302))
-                PrintLine(1, CStr(Option303))
-                PrintLine(1, CStr(Option304))
-                PrintLine(1, CStr(Option305))
-                PrintLine(1, CStr(Option306))
-                PrintLine(1, CStr(Option307))
-                PrintLine(1, CStr(Option308))
-                PrintLine(1, CStr(Option309))
-                PrintLine(1, CStr(Option310))
-                PrintLine(1, CStr(Option311))
-                PrintLine(1, CStr(Option312))
-                PrintLine(1, CStr(Option313))
-                PrintLine(1, CStr(Option314))
-                PrintLine(1, CStr(Option315))
-                PrintLine(1, CStr(Option316))
-                PrintLine(1, CStr(Option317))
-                PrintLine(1, CStr(Option318))
-                PrintLine(1, CStr(Option319))
-                PrintLine(1, CStr(Option320))
-                PrintLine(1, CStr(Option321))
-                PrintLine(1, CStr(Option322))
-                PrintLine(1, CStr(Option323))
-                PrintLine(1, CStr(Option324))
-                PrintLine(1, CStr(Option325))
-                PrintLine(1, CStr(Option326))
-                PrintLine(1, CStr(Option327))
-                PrintLine(1, CStr(Option328))
-                PrintLine(1, CStr(Option329))
-                PrintLine(1, CStr(Option330))
-                PrintLine(1, Option4(0))
-                PrintLine(1, Option4(1))
-                PrintLine(1, Option4(2))
-                PrintLine(1, Option4(3))
-                PrintLine(1, Option4(4))
-                PrintLine(1, Option4(5))
-                PrintLine(1, Option4(6))
-                PrintLine(1, Option4(7))
-                PrintLine(1, Option4(8))
-                PrintLine(1, CStr(Option51))
-                PrintLine(1, CStr(Option211))
-                FileClose(1)
+                SaveSettings()
             Else
-                Mutx.ReleaseMutex()
-                Exit Sub
+                Return False
             End If
         End Try
-        ' Application.Run blocks until the main form closes. Only after that is the mutex
-        ' released.
-        Application.Run(New Form1)
-        Mutx.ReleaseMutex()
+        Return True
+    End Function
+    ''' <summary>
+    ''' Writes the settings to the per-user config.ini.
+    ''' </summary>
+    Friend Sub SaveSettings()
+        If IO.Directory.Exists(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\Selrezo\MalBlocker") = False Then
+            IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\Selrezo\MalBlocker")
+        End If
+        ' The write order must match the read order above line for line, or the next start
+        ' will report a damaged file. CStr on a Boolean writes "True" or "False", which
+        ' CBool reads back.
+        FileOpen(1, Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\Selrezo\MalBlocker\config.ini", OpenMode.Output)
+        PrintLine(1, Option1(0))
+        PrintLine(1, Option1(1))
+        PrintLine(1, Option1(2))
+        PrintLine(1, Option1(3))
+        PrintLine(1, Option1(4))
+        PrintLine(1, Option1(5))
+        PrintLine(1, Option1(6))
+        PrintLine(1, Option1(7))
+        PrintLine(1, Option1(8))
+        PrintLine(1, CStr(Option21))
+        PrintLine(1, CStr(Option22))
+        PrintLine(1, CStr(Option23))
+        PrintLine(1, CStr(Option301))
+        PrintLine(1, CStr(Option302))
+        PrintLine(1, CStr(Option303))
+        PrintLine(1, CStr(Option304))
+        PrintLine(1, CStr(Option305))
+        PrintLine(1, CStr(Option306))
+        PrintLine(1, CStr(Option307))
+        PrintLine(1, CStr(Option308))
+        PrintLine(1, CStr(Option309))
+        PrintLine(1, CStr(Option310))
+        PrintLine(1, CStr(Option311))
+        PrintLine(1, CStr(Option312))
+        PrintLine(1, CStr(Option313))
+        PrintLine(1, CStr(Option314))
+        PrintLine(1, CStr(Option315))
+        PrintLine(1, CStr(Option316))
+        PrintLine(1, CStr(Option317))
+        PrintLine(1, CStr(Option318))
+        PrintLine(1, CStr(Option319))
+        PrintLine(1, CStr(Option320))
+        PrintLine(1, CStr(Option321))
+        PrintLine(1, CStr(Option322))
+        PrintLine(1, CStr(Option323))
+        PrintLine(1, CStr(Option324))
+        PrintLine(1, CStr(Option325))
+        PrintLine(1, CStr(Option326))
+        PrintLine(1, CStr(Option327))
+        PrintLine(1, CStr(Option328))
+        PrintLine(1, CStr(Option329))
+        PrintLine(1, CStr(Option330))
+        PrintLine(1, Option4(0))
+        PrintLine(1, Option4(1))
+        PrintLine(1, Option4(2))
+        PrintLine(1, Option4(3))
+        PrintLine(1, Option4(4))
+        PrintLine(1, Option4(5))
+        PrintLine(1, Option4(6))
+        PrintLine(1, Option4(7))
+        PrintLine(1, Option4(8))
+        PrintLine(1, CStr(Option51))
+        PrintLine(1, CStr(Option211))
+        FileClose(1)
     End Sub
 End Module
