@@ -42,9 +42,11 @@ Public Class Form1
     End Sub
     '保存: the controls' values go back into the settings and into the per-user config.ini.
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+        Dim lines1 As String() = TextBox1.Lines
+        Dim lines4 As String() = TextBox2.Lines
         For i As Integer = 0 To 8
-            Option1(i) = If(i < TextBox1.Lines.Length, TextBox1.Lines(i), "")
-            Option4(i) = If(i < TextBox2.Lines.Length, TextBox2.Lines(i), "")
+            Option1(i) = If(i < lines1.Length, lines1(i), "")
+            Option4(i) = If(i < lines4.Length, lines4(i), "")
         Next
         Option21 = CheckBox1.Checked
         Option211 = CheckBox2.Checked

@@ -86,7 +86,7 @@ Namespace Global.Microsoft.Web.WebView2.WinForms
             End Get
             Set(value As Uri)
                 sourceUri = value
-                If CoreWebView2 IsNot Nothing Then Later(Sub() RaiseEvent NavigationCompleted(Me, New CoreWebView2NavigationCompletedEventArgs()))
+                If CoreWebView2 IsNot Nothing Then NavigateLater()
             End Set
         End Property
 
@@ -94,7 +94,7 @@ Namespace Global.Microsoft.Web.WebView2.WinForms
             If CoreWebView2 Is Nothing Then
                 CoreWebView2 = New CoreWebView2()
                 Later(Sub() RaiseEvent CoreWebView2InitializationCompleted(Me, New CoreWebView2InitializationCompletedEventArgs()))
-                If sourceUri IsNot Nothing Then Later(Sub() RaiseEvent NavigationCompleted(Me, New CoreWebView2NavigationCompletedEventArgs()))
+                If sourceUri IsNot Nothing Then NavigateLater()
             End If
             Return Task.CompletedTask
         End Function
@@ -103,6 +103,10 @@ Namespace Global.Microsoft.Web.WebView2.WinForms
         Protected Overrides Sub OnClick(e As EventArgs)
             MyBase.OnClick(e)
             If CoreWebView2 IsNot Nothing AndAlso sourceUri IsNot Nothing Then CoreWebView2.RequestNewWindow(sourceUri.AbsoluteUri)
+        End Sub
+
+        Private Sub NavigateLater()
+            Later(Sub() RaiseEvent NavigationCompleted(Me, New CoreWebView2NavigationCompletedEventArgs()))
         End Sub
 
         Private Shared Sub Later(raise As Action)
