@@ -16,7 +16,6 @@ Public Class Form3
         webview.Top = -7
         webview.Width = 320
         webview.Height = 266
-        webview.Source = New Uri("http://ads.malblocker-site.example/malblocker/ad2.htm")
         webview.Visible = False
         AddHandler webview.NavigationCompleted, AddressOf webview_NavigationCompleted
         AddHandler webview.CoreWebView2InitializationCompleted, AddressOf webview_InitializationCompleted
@@ -47,7 +46,8 @@ Public Class Form3
         End If
     End Sub
     Private Sub webview_NavigationCompleted(sender As Object, e As CoreWebView2NavigationCompletedEventArgs)
-        ' NewWindowRequested イベントハンドラを登録します。
+        ' NewWindowRequested イベントハンドラを登録します（読み込みのたびに重ねて登録しない）。
+        RemoveHandler webview.CoreWebView2.NewWindowRequested, AddressOf webview_NewWindowRequested
         AddHandler webview.CoreWebView2.NewWindowRequested, AddressOf webview_NewWindowRequested
 
         webview.DefaultBackgroundColor = System.Drawing.SystemColors.Control
@@ -57,6 +57,7 @@ Public Class Form3
     End Sub
 
     Private Sub webview_InitializationCompleted(sender As Object, e As CoreWebView2InitializationCompletedEventArgs)
+        If Not e.IsSuccess Then Return ' 初期化に失敗したときは CoreWebView2 がない
         webview.CoreWebView2.Settings.AreDefaultScriptDialogsEnabled = False  ' スクリプトダイアログを無効化
         webview.CoreWebView2.Settings.AreDefaultContextMenusEnabled = False   ' コンテキストメニューを無効化
         webview.CoreWebView2.Settings.AreDevToolsEnabled = False               ' 開発者ツールを無効化
@@ -85,13 +86,19 @@ Public Class Form3
         Process.Start("http://ads.malblocker-site.example/malblocker/download.htm")
     End Sub
     Private Async Sub InitializeAsync()
-        ' Cacheを固定する
-        ' （既定だとユーザープロファイルにできるため）
-        Dim cacheFile As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "MalBlockerCache")
-        Dim env As CoreWebView2Environment = Await CoreWebView2Environment.CreateAsync(Nothing, cacheFile, Nothing)
-        Await webview.EnsureCoreWebView2Async(env)
+        Try
+            ' Cacheを固定する
+            ' （既定だとユーザープロファイルにできるため）
+            Dim cacheFile As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "MalBlockerCache")
+            Dim env As CoreWebView2Environment = Await CoreWebView2Environment.CreateAsync(Nothing, cacheFile, Nothing)
+            Await webview.EnsureCoreWebView2Async(env)
+            ' 初期化のあとで開く（先に Source を設定すると既定の環境で初期化される）
+            webview.Source = New Uri("http://ads.malblocker-site.example/malblocker/ad2.htm")
 
-        ' キャッシュをクリアする
-        Await webview.CoreWebView2.Profile.ClearBrowsingDataAsync()
+            ' キャッシュをクリアする
+            Await webview.CoreWebView2.Profile.ClearBrowsingDataAsync()
+        Catch ex As Exception
+            ' WebView2 を使えないときは広告を表示しない
+        End Try
     End Sub
 End Class

@@ -7,12 +7,16 @@ Imports Microsoft.Web.WebView2.Core
 
 Namespace Global.Microsoft.Web.WebView2.Core
     Public Class CoreWebView2Environment
-        Public Shared Function CreateAsync(browserExecutableFolder As String, userDataFolder As String, options As Object) As Task(Of CoreWebView2Environment)
-            Return Task.FromResult(New CoreWebView2Environment())
+        Public Property UserDataFolder As String
+
+        Public Shared Async Function CreateAsync(browserExecutableFolder As String, userDataFolder As String, options As Object) As Task(Of CoreWebView2Environment)
+            Await Task.Yield()
+            Return New CoreWebView2Environment With {.UserDataFolder = userDataFolder}
         End Function
     End Class
 
     Public Class CoreWebView2
+        Public Property Environment As CoreWebView2Environment
         Public ReadOnly Property Settings As New CoreWebView2Settings
         Public ReadOnly Property Profile As New CoreWebView2Profile
         Public Event NewWindowRequested As EventHandler(Of CoreWebView2NewWindowRequestedEventArgs)
@@ -42,6 +46,9 @@ Namespace Global.Microsoft.Web.WebView2.Core
 
     Public Class CoreWebView2InitializationCompletedEventArgs
         Inherits EventArgs
+
+        ' Nothing here can fail to start.
+        Public ReadOnly Property IsSuccess As Boolean = True
     End Class
 
     Public Class CoreWebView2NavigationCompletedEventArgs
@@ -79,20 +86,25 @@ Namespace Global.Microsoft.Web.WebView2.WinForms
             End Set
         End Property
 
-        ' Setting Source on a ready control navigates; before that, ensuring the control does.
+        ' Setting Source navigates, and on a control not yet started it first starts it with the
+        ' default environment.
         Public Property Source As Uri
             Get
                 Return sourceUri
             End Get
             Set(value As Uri)
                 sourceUri = value
-                If CoreWebView2 IsNot Nothing Then NavigateLater()
+                If CoreWebView2 IsNot Nothing Then NavigateLater() Else EnsureCoreWebView2Async(Nothing)
             End Set
         End Property
 
+        ' Once started, the control refuses to be started again with another environment.
         Public Function EnsureCoreWebView2Async(environment As CoreWebView2Environment) As Task
+            If CoreWebView2 IsNot Nothing AndAlso environment IsNot Nothing AndAlso environment IsNot CoreWebView2.Environment Then
+                Throw New ArgumentException("WebView2 was already started with another environment.")
+            End If
             If CoreWebView2 Is Nothing Then
-                CoreWebView2 = New CoreWebView2()
+                CoreWebView2 = New CoreWebView2 With {.Environment = If(environment, New CoreWebView2Environment())}
                 Later(Sub() RaiseEvent CoreWebView2InitializationCompleted(Me, New CoreWebView2InitializationCompletedEventArgs()))
                 If sourceUri IsNot Nothing Then NavigateLater()
             End If

@@ -18,6 +18,16 @@ Public Class Form3Tests
             Assert.False(form.LinkLabel1.Visible)
             PumpUntil(Function() form.LinkLabel1.Visible)
             Assert.True(form.LinkLabel1.Visible)
+            ' The ad runs on the browser cache that Form3 sets up.
+            Dim view = form.Controls.OfType(Of Microsoft.Web.WebView2.WinForms.WebView2)().Single()
+            Assert.EndsWith("MalBlockerCache", view.CoreWebView2.Environment.UserDataFolder)
+            ' A second page loaded in the ad still sends each popup request to Form3's handler once.
+            Dim navigations As Integer = 0
+            AddHandler view.NavigationCompleted, Sub() navigations += 1
+            view.Source = New Uri(view.Source, "download.htm")
+            PumpUntil(Function() navigations = 1)
+            Dim handlers = CType(view.CoreWebView2.GetType().GetField("NewWindowRequestedEvent", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(view.CoreWebView2), [Delegate])
+            Assert.Single(handlers.GetInvocationList())
             form.Close()
             Application.DoEvents()
             Assert.True(form.Visible)
