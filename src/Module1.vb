@@ -59,12 +59,12 @@ Module Module1
         ' returns at once and does not wait.
         Dim Mutx As New System.Threading.Mutex(False, "MalBlocker")
         If Mutx.WaitOne(0, False) = False Then
-            Dim shkey As IntPtr = FindWindow(vbNullString, title & " " & ver & " 設定")
+            Dim settingsWindow As IntPtr = FindWindow(vbNullString, title & " " & ver & " 設定")
             ' Command 8 (SW_SHOWNA) shows the window without activating it, and 9 (SW_RESTORE)
             ' restores it if minimized. SetForegroundWindow then brings it to the front.
-            ShowWindow(shkey, 8)
-            ShowWindow(shkey, 9)
-            SetForegroundWindow(shkey)
+            ShowWindow(settingsWindow, 8)
+            ShowWindow(settingsWindow, 9)
+            SetForegroundWindow(settingsWindow)
             Return
         End If
         ' The CPU identifier is one part of the hardware fingerprint.
