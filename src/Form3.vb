@@ -89,8 +89,8 @@ Public Class Form3
         Try
             ' Cacheを固定する
             ' （既定だとユーザープロファイルにできるため）
-            Dim cacheFile As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "MalBlockerCache")
-            Dim env As CoreWebView2Environment = Await CoreWebView2Environment.CreateAsync(Nothing, cacheFile, Nothing)
+            Dim cacheFolder As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "MalBlockerCache")
+            Dim env As CoreWebView2Environment = Await CoreWebView2Environment.CreateAsync(Nothing, cacheFolder, Nothing)
             Await webview.EnsureCoreWebView2Async(env)
             ' 初期化のあとで開く（先に Source を設定すると既定の環境で初期化される）
             webview.Source = New Uri("http://ads.malblocker-site.example/malblocker/ad2.htm")
