@@ -66,7 +66,6 @@ Public Class Form3
         webview.CoreWebView2.Settings.IsStatusBarEnabled = False              ' ステータスバーを非表示
         webview.CoreWebView2.Settings.AreHostObjectsAllowed = False          ' ホストオブジェクトのアクセスを無効化
         webview.CoreWebView2.Settings.IsWebMessageEnabled = False          ' WebMessage を無効化
-        webview.CoreWebView2.Settings.AreDefaultScriptDialogsEnabled = False  ' デフォルトのスクリプトダイアログを無効化
     End Sub
 
     ' 新しいウィンドウのリクエストをハンドルするイベントハンドラ
