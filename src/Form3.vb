@@ -3,11 +3,11 @@ Imports Microsoft.Web.WebView2.WinForms
 Imports Microsoft.Win32
 
 Public Class Form3
-    Dim webview As New WebView2
+    Dim webview As WebView2
 
     Private Sub Form3_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
-    webview = New Microsoft.Web.WebView2.WinForms.WebView2
+        webview = New WebView2
         ' すべて PC のキャッシュを使用する設定にする
         InitializeAsync()
 
